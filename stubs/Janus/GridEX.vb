@@ -125,8 +125,11 @@ Namespace Janus.Windows.GridEX
             Lista.BeginUpdate()
             Lista.Items.Clear()
             Lista.Columns.Clear()
+            ' With ColumnAutoResize the widths are scaled so that the columns fill the grid.
+            Dim larghezze As Integer() = RootTable.Columns.Visibili.Select(Function(c) If(c.Width > 0, c.Width, 100)).ToArray()
+            Dim scala As Double = If(ColumnAutoResize AndAlso larghezze.Length > 0, (Lista.ClientSize.Width - 4) / larghezze.Sum(), 1)
             For Each colonna As GridEXColumn In RootTable.Columns.Visibili
-                Lista.Columns.Add(colonna.Caption, If(colonna.Width > 0, colonna.Width, 100))
+                Lista.Columns.Add(colonna.Caption, CInt(If(colonna.Width > 0, colonna.Width, 100) * scala))
             Next
             For Each riga As GridEXRow In Righe
                 Mostra(riga)
