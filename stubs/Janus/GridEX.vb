@@ -8,7 +8,6 @@ Namespace Janus.Windows.GridEX
 
     Public Enum InheritableBoolean
         [False]
-        [True]
     End Enum
 
     Public Enum EnterKeyBehavior
