@@ -13,7 +13,8 @@ Partial Public Class frmImportaCSV
     Private Sub cmdImporta_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdImporta.Click
         ' Any runtime error jumps to Errore. That handler resumes at the statement after the one
         ' that failed, so no single failure ends the import, and a failed assignment leaves its
-        ' Dato element unchanged.
+        ' Dato element unchanged. Only while the file is copied and opened do errors jump to
+        ' ErroreApertura instead, which ends the import.
         On Error GoTo Errore
 
         ' This is the default grid until a section option is matched below.
@@ -57,6 +58,7 @@ Partial Public Class frmImportaCSV
 
             UiStatusBar1.Panels(0).Text = "Importazioni dati modello... Attendere. " & ContaRecord
             'Importo i file in TEMP
+            On Error GoTo ErroreApertura
 
             'Cancello il file SCHEMA.INI se c'è già
             If File.Exists(percorsoTemp & "schema.ini") Then
@@ -130,6 +132,7 @@ Partial Public Class frmImportaCSV
             ' RecordCount. The table name is the fixed copy made above, so the user's own file
             ' name never reaches the query.
             Recordset.Open("SELECT * FROM dettaglio.csv", Connessione, ADODB.CursorTypeEnum.adOpenKeyset, ADODB.LockTypeEnum.adLockReadOnly)
+            On Error GoTo Errore
             Dim K As Integer
 
             ' An empty file is at EOF at once. The column check and the progress setup are skipped
@@ -1254,6 +1257,7 @@ Partial Public Class frmImportaCSV
                 ' ContaRecord counts the records passed to AggiungiRiga; a skipped header is not
                 ' included.
                 ContaRecord = ContaRecord + 1
+                UiStatusBar1.Panels(1).ProgressBarValue = UiStatusBar1.Panels(1).ProgressBarValue + 1
                 UiStatusBar1.Panels(0).Text = "Importazioni dati modello... Attendere. " & ContaRecord & " righe importate."
                 ' DoEvents lets the status bar repaint during long files. The disabled form keeps
                 ' clicks from re-entering this handler meanwhile.
@@ -1287,8 +1291,8 @@ Partial Public Class frmImportaCSV
 
         Application.DoEvents()
         ' The prompt appears after every run that reaches this point, including an empty file or
-        ' an empty file name. It does not appear after a rejected column count, which exits
-        ' earlier.
+        ' an empty file name. It does not appear after a rejected column count or a file that
+        ' could not be copied or opened, which exit earlier.
         If MsgBox("Importazione terminata. Vuoi eseguire il controllo formale dei quadri?", MsgBoxStyle.YesNo Or MsgBoxStyle.Question, "Controllo Formale") = MsgBoxResult.Yes Then
             frmModello.ControlloFormale()
         End If
@@ -1299,6 +1303,15 @@ Errore:
         ' loop, for example, still reaches MoveNext and goes on to the next record after
         ' GestioneERRORE has run.
         Resume Next
+ErroreApertura:
+        ' Without the copy, its schema or an open recordset there is nothing to read, so the
+        ' import ends here, with the connection closed and the form restored.
+        GestioneERRORE(Me.Text)
+        If Connessione.State = ADODB.ObjectStateEnum.adStateOpen Then Connessione.Close()
+        Me.UseWaitCursor = False
+        Me.Enabled = True
+        Me.Cursor = Cursors.Default
+        UiStatusBar1.Panels(0).Text = ""
     End Sub
 
 End Class

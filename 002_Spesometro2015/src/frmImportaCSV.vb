@@ -7,6 +7,9 @@ Partial Public Class frmImportaCSV
     ''' Procedura che genera un file di esempio in formato csv in base allo schema scelto
     ''' </summary>
     Private Sub cmdGeneraFileEsempio_Click(sender As Object, e As EventArgs) Handles cmdGeneraFileEsempio.Click
+        ' A file that cannot be deleted or written jumps to Errore, which shows the error and
+        ' enables the form again.
+        On Error GoTo Errore
         ' Stays empty if the dialog returns no name, and the check further down then skips all
         ' writing.
         Dim sFile As String = ""
@@ -61,7 +64,7 @@ Partial Public Class frmImportaCSV
         If sFile <> "" Then
             ' Disabling the form and showing the wait cursor keeps a second click from starting
             ' another write while this one runs. Both settings are undone after the confirmation
-            ' message.
+            ' message, or after the error message in Errore.
             Me.Enabled = False
             Me.UseWaitCursor = True
             ' The path was already confirmed in the save dialog. Any existing file at that path is
@@ -528,6 +531,11 @@ Partial Public Class frmImportaCSV
             Me.Enabled = True
             Me.UseWaitCursor = False
         End If
+        Exit Sub
+Errore:
+        GestioneERRORE("Crea file")
+        Me.Enabled = True
+        Me.UseWaitCursor = False
     End Sub
 
 

@@ -13,6 +13,11 @@ Public Enum LockTypeEnum
     adLockReadOnly = 1
 End Enum
 
+Public Enum ObjectStateEnum
+    adStateClosed = 0
+    adStateOpen = 1
+End Enum
+
 Public Class Connection
     Public Property ConnectionString As String
     Friend Sqlite As SqliteConnection
@@ -34,6 +39,12 @@ Public Class Connection
             comando.ExecuteNonQuery()
         End Using
     End Sub
+
+    Public ReadOnly Property State As ObjectStateEnum
+        Get
+            Return If(Sqlite Is Nothing AndAlso Cartella Is Nothing, ObjectStateEnum.adStateClosed, ObjectStateEnum.adStateOpen)
+        End Get
+    End Property
 
     Public Sub Close()
         If Sqlite IsNot Nothing Then Sqlite.Close()

@@ -21,6 +21,19 @@ Public Class ImportaCSVTest
     End Sub
 
     <Fact>
+    Public Sub GeneraFileEsempio_CartellaDiSolaLettura_MostraLErroreERiabilitaLaFinestra()
+        Dim abilitata As Boolean
+        Esegui(Sub()
+                   MyProject.Forms.frmImportaCSV.Show()
+                   MyProject.Forms.frmImportaCSV.cmdGeneraFileEsempio.PerformClick()
+                   abilitata = MyProject.Forms.frmImportaCSV.Enabled AndAlso Not MyProject.Forms.frmImportaCSV.UseWaitCursor
+               End Sub, FileDialog("/proc/dettaglioFA.csv"), Messaggio())
+
+        Assert.True(abilitata)
+        Assert.StartsWith("Crea file: Errore ", Assert.Single(Messaggi))
+    End Sub
+
+    <Fact>
     Public Sub Importa_NormalizzaLeRigheNellaGrigliaConITotali_EOffreIlControlloFormale()
         Dim csv As String = FileCsv(IntestazioneFE,
                                     "01234567890;RSSMRA80A01H501U;x;;c;X;07/03/2015;8/3/2015;FT/1;1.234;271",
@@ -76,6 +89,28 @@ Public Class ImportaCSVTest
 
         Assert.Equal({"01234567890|||0|0||1000|200|0|0|0|0|0|0|0|5"}, valori)
         Assert.StartsWith("Import elenchi modelli da file .CSV: Errore 13: ", Messaggi(0))
+    End Sub
+
+    <Fact>
+    Public Sub Importa_CopiaNonRiuscita_MostraLErroreUnaVoltaEFinisce()
+        ' TEMP names a folder that does not exist, so neither schema.ini nor the copy can be made.
+        Dim csv As String = FileCsv("RSSMRA80A01H501U;3;1500;B")
+        Dim temp As String = Environment.GetEnvironmentVariable("TEMP")
+        Dim abilitata As Boolean
+        Environment.SetEnvironmentVariable("TEMP", Path.Combine(temp, Guid.NewGuid().ToString("N")))
+        Try
+            Esegui(Sub()
+                       MyProject.Forms.frmImportaCSV.optModelloSA.Checked = True
+                       MyProject.Forms.frmImportaCSV.Show()
+                       MyProject.Forms.frmImportaCSV.cmdImporta.PerformClick()
+                       abilitata = MyProject.Forms.frmImportaCSV.Enabled
+                   End Sub, FileDialog(csv), Messaggio())
+        Finally
+            Environment.SetEnvironmentVariable("TEMP", temp)
+        End Try
+
+        Assert.True(abilitata)
+        Assert.StartsWith("Import elenchi modelli da file .CSV: Errore ", Assert.Single(Messaggi))
     End Sub
 
     <Fact>
