@@ -1,5 +1,4 @@
 Partial Public Class frmImportaCSV
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Strips spaces, dots, colons, semicolons and commas, and also hyphens unless NU is True. For

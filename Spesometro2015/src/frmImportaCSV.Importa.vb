@@ -2,7 +2,6 @@ Imports System.IO
 Imports Janus.Windows.GridEX
 
 Partial Public Class frmImportaCSV
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Imports the chosen CSV into the grid of the section whose option is checked. It copies the

@@ -1,5 +1,4 @@
 Partial Class frmImportaCSV
-    Inherits System.Windows.Forms.Form
 #Region " Codice generato da Progettazione Windows Form "
 
     'NOTA: la procedura che segue è richiesta da Progettazione Windows Form

@@ -1,7 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.IO
 Partial Public Class frmImportaCSV
-    Inherits System.Windows.Forms.Form
 
     ''' <summary>
     ''' Procedura che genera un file di esempio in formato csv in base allo schema scelto
