@@ -1,13 +1,14 @@
 Partial Public Class frmImportaCSV
 
     ''' <summary>
-    ''' Strips spaces, dots, colons, semicolons and commas, and also hyphens unless NU is True. For
-    ''' example, "12.345-6" gives "123456", or "12345-6" with NU True.
+    ''' Strips spaces, dots, colons, semicolons and commas, and also hyphens unless
+    ''' tsTieniTrattini is True. For example, "12.345-6" gives "123456", or "12345-6" with
+    ''' tsTieniTrattini True.
     ''' </summary>
-    Private Function TogliSpazi(ByVal tsCampo As String, Optional ByVal NU As Boolean = False) As String
+    Private Function TogliSpazi(ByVal tsCampo As String, Optional ByVal tsTieniTrattini As Boolean = False) As String
         TogliSpazi = Trim(Replace(tsCampo, " ", ""))
         TogliSpazi = Trim(Replace(TogliSpazi, ".", ""))
-        If NU = False Then
+        If tsTieniTrattini = False Then
             TogliSpazi = Trim(Replace(TogliSpazi, "-", ""))
         End If
         TogliSpazi = Trim(Replace(TogliSpazi, ":", ""))

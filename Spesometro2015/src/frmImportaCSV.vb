@@ -19,7 +19,7 @@ Partial Public Class frmImportaCSV
         Dim s(25) As String
         ' The sample row is built by plain concatenation. The separators come from the values
         ' themselves, not from this loop.
-        Dim rga As String = ""
+        Dim riga As String = ""
         Dim i As Integer = 0
         Dim MyHeaders As String = ""
 
@@ -123,13 +123,13 @@ Partial Public Class frmImportaCSV
                     ' two-line layout the import expects to be filled in.
                     MyFile.WriteLine(MyHeaders)
 
-                    rga = ""
+                    riga = ""
                     ' The upper bound must equal the number of values set for this record. A
                     ' higher bound would read unset entries, which are Nothing and add no text.
                     For i = 1 To 16
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
 
@@ -146,11 +146,11 @@ Partial Public Class frmImportaCSV
                     ' As in FA, only the last value has no separator.
                     s(4) = "A"
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 4
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloBL.Checked = True Then
@@ -222,11 +222,11 @@ Partial Public Class frmImportaCSV
                     s(25) = "999999999"
 
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 25
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
 
@@ -261,11 +261,11 @@ Partial Public Class frmImportaCSV
 
                     MyFile.WriteLine(MyHeaders)
 
-                    rga = ""
+                    riga = ""
                     For i = 1 To 11
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloNE.Checked = True Then
@@ -287,11 +287,11 @@ Partial Public Class frmImportaCSV
                     ' The NE row has seven values, matching the loop bound of 7.
                     s(7) = "999999999"
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 7
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloDF.Checked = True Then
@@ -308,11 +308,11 @@ Partial Public Class frmImportaCSV
                     s(4) = "A"
 
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 4
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloFR.Checked = True Then
@@ -339,11 +339,11 @@ Partial Public Class frmImportaCSV
                     s(9) = "999999999"
 
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 9
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloNR.Checked = True Then
@@ -361,11 +361,11 @@ Partial Public Class frmImportaCSV
                     ' The NR row has five values, and the loop bound matches.
                     s(5) = "999999999"
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 5
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloFN.Checked = True Then
@@ -412,11 +412,11 @@ Partial Public Class frmImportaCSV
                     s(16) = "999999999"
 
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 16
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             ElseIf optModelloTU.Checked = True Then
@@ -460,11 +460,11 @@ Partial Public Class frmImportaCSV
                     s(13) = "999999999"
 
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 13
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
 
                 End Using
@@ -515,11 +515,11 @@ Partial Public Class frmImportaCSV
                     s(16) = "999999999"
 
                     MyFile.WriteLine(MyHeaders)
-                    rga = ""
+                    riga = ""
                     For i = 1 To 16
-                        rga = rga & s(i)
+                        riga = riga & s(i)
                     Next
-                    MyFile.WriteLine(rga)
+                    MyFile.WriteLine(riga)
                     MyFile.Close()
                 End Using
             End If

@@ -171,7 +171,7 @@ Public Class frmModello
     ''' <summary>Shows the search dialog for the list and then the key that it handed back.</summary>
     Private Sub Ricerca(ByVal tabella As String, Optional ByVal parametro As String = "")
         Dim dialogo As New frmRicerca
-        dialogo.CortruisciRicerca(tabella, parametro)
+        dialogo.CostruisciRicerca(tabella, parametro)
         dialogo.ShowDialog(Me)
         lblRisultatoRicerca.Text = "Risultato ricerca: " & RisultatoRicerca
     End Sub

@@ -5,7 +5,7 @@ Imports System.Globalization.CultureInfo
 Imports Janus.Windows.GridEX
 
 ''' <summary>
-''' Search dialog. The caller builds it with CortruisciRicerca, shows it, then reads
+''' Search dialog. The caller builds it with CostruisciRicerca, shows it, then reads
 ''' RisultatoRicerca.
 ''' </summary>
 Public Class frmRicerca
@@ -13,15 +13,15 @@ Public Class frmRicerca
 #Region " Variabili e Costanti "
 
     ''' <summary>
-    ''' Name of the list currently shown, as passed to CortruisciRicerca.
+    ''' Name of the list currently shown, as passed to CostruisciRicerca.
     ''' </summary>
     Dim TabellaRicerca As String
 
 #End Region
 
-    Private Sub txtFiltroContatti_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFiltro.TextChanged
+    Private Sub txtFiltro_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtFiltro.TextChanged
         ' The filter always targets the hidden "fulltext" column, so every list built in
-        ' CortruisciRicerca must add a column with that name. The filter is rebuilt on each
+        ' CostruisciRicerca must add a column with that name. The filter is rebuilt on each
         ' keystroke and matches rows whose text contains the typed characters.
         rptcListaCerca.RootTable.FilterCondition = New GridEXFilterCondition(rptcListaCerca.RootTable.Columns("fulltext"), ConditionOperator.Contains, txtFiltro.Text)
     End Sub
@@ -30,7 +30,7 @@ Public Class frmRicerca
     ''' "_CODICEATTIVITA", "Modelli" or "_ANA_CLI_FOR"; any other value leaves the grid as it was.
     ''' cParametro is only used by "Modelli", where "BL" or "SE" selects TIPO_DATI and the title.
     ''' </summary>
-    Public Sub CortruisciRicerca(ByVal cTabellaRicerca As String, Optional ByVal cParametro As String = "")
+    Public Sub CostruisciRicerca(ByVal cTabellaRicerca As String, Optional ByVal cParametro As String = "")
 
         Dim objRecordset As New ADODB.Recordset
         Dim objRow As Janus.Windows.GridEX.GridEXRow
@@ -307,7 +307,7 @@ Public Class frmRicerca
         End Select
 
     End Sub
-    Private Sub rptcLista_RowDoubleClick(ByVal sender As Object, ByVal e As Janus.Windows.GridEX.RowActionEventArgs) Handles rptcListaCerca.RowDoubleClick
+    Private Sub rptcListaCerca_RowDoubleClick(ByVal sender As Object, ByVal e As Janus.Windows.GridEX.RowActionEventArgs) Handles rptcListaCerca.RowDoubleClick
         With rptcListaCerca
             If .RowCount = 0 Then Exit Sub
             ' Cell 0 holds the key in every list (activity code or ID), so callers get it through
@@ -332,18 +332,18 @@ Public Class frmRicerca
             ' On an empty grid OK does nothing and the dialog stays open.
             If .RowCount = 0 Then Exit Sub
 
-            Dim n1 As GridEXRow
+            Dim riga As GridEXRow
 
-            ' If nothing is selected, indexing SelectedItems fails and is skipped, so n1 stays
+            ' If nothing is selected, indexing SelectedItems fails and is skipped, so riga stays
             ' Nothing and the dialog stays open. Error trapping stays off for the rest of this
             ' handler.
             On Error Resume Next
 
-            n1 = .SelectedItems(0).GetRow()
+            riga = .SelectedItems(0).GetRow()
 
-            If n1 Is Nothing Then Exit Sub
+            If riga Is Nothing Then Exit Sub
 
-            RisultatoRicerca = n1.Cells(0).Value
+            RisultatoRicerca = riga.Cells(0).Value
             Me.Close()
             Me.Dispose()
         End With
