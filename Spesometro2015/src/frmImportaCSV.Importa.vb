@@ -22,14 +22,12 @@ Partial Public Class frmImportaCSV
         Dim Connessione As ADODB.Connection
         Dim Recordset As ADODB.Recordset
         Dim NumeroColonneFileCSV As Integer
-        Dim percorsoInstallazione As String
         Dim percorsoTemp As String
         Dim ContaRecord As Long
 
-        ' Both paths end in a backslash so that file names can be appended directly. The TEMP
+        ' The path ends in a backslash so that file names can be appended directly. The TEMP
         ' folder holds both schema.ini and the copied file.
         percorsoTemp = Environment.GetEnvironmentVariable("TEMP") & "\"
-        percorsoInstallazione = My.Application.Info.DirectoryPath & "\"
 
         Connessione = New ADODB.Connection
         Recordset = New ADODB.Recordset
@@ -145,9 +143,8 @@ Partial Public Class frmImportaCSV
                 ' A wrong column count stops the import before any row reaches the grid. This path
                 ' leaves through Exit Sub, not the common exit below, so it closes the recordset
                 ' and connection and re-enables the form itself.
-                If CInt(Recordset.Fields.Count) <> NumeroColonneFileCSV Then
-                    ' 64 is the information icon style of MsgBox.
-                    MsgBox("Nel file sono presenti " & Recordset.Fields.Count & " colonne invece che le " & NumeroColonneFileCSV & " richieste. File non conforme.", 64, "Controllo")
+                If Recordset.Fields.Count <> NumeroColonneFileCSV Then
+                    MsgBox("Nel file sono presenti " & Recordset.Fields.Count & " colonne invece che le " & NumeroColonneFileCSV & " richieste. File non conforme.", MsgBoxStyle.Information, "Controllo")
                     Recordset.Close()
                     Connessione.Close()
 

@@ -256,7 +256,7 @@ Partial Class frmImportaCSV
         UiStatusBarPanel1.Width = 826
         UiStatusBarPanel2.BorderColor = System.Drawing.Color.Empty
         UiStatusBarPanel2.Key = ""
-        UiStatusBarPanel2.PanelType = CType(2, Janus.Windows.UI.StatusBar.StatusBarPanelType)
+        UiStatusBarPanel2.PanelType = Janus.Windows.UI.StatusBar.StatusBarPanelType.ProgressBar
         UiStatusBarPanel2.ProgressBarValue = 0
         UiStatusBarPanel2.Visible = False
         Me.UiStatusBar1.Panels.AddRange(New Janus.Windows.UI.StatusBar.UIStatusBarPanel() {UiStatusBarPanel1, UiStatusBarPanel2})

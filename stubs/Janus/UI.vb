@@ -19,8 +19,8 @@ End Namespace
 Namespace Janus.Windows.UI.StatusBar
 
     Public Enum StatusBarPanelType
-        TextPanel = 0
-        ProgressBar = 2
+        TextPanel
+        ProgressBar
     End Enum
 
     Public Class UIStatusBar
